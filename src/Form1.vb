@@ -278,6 +278,7 @@ Public Class Form1
     Private Sub MoveFilesIntoSeperateFoldersToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MoveFilesIntoSeperateFoldersToolStripMenuItem.Click
         ' Maximum must equal the count enumerated below, or ProgressBar1.Value exceeds it.
         ProgressBar1.Maximum = My.Computer.FileSystem.GetFiles(TextBox1.Text, FileIO.SearchOption.SearchTopLevelOnly, "*.*").Count
+        ProgressBar1.Value = 0
         Dim counter As Integer
         Dim folder As String
         For Each DobljenFile As String In My.Computer.FileSystem.GetFiles(TextBox1.Text, FileIO.SearchOption.SearchTopLevelOnly, "*.*")

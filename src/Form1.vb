@@ -5,6 +5,7 @@ Public Class Form1
 
 #Region "Kopiranje do 1 nivoja - deluje"
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If BackgroundWorker1.IsBusy Then Exit Sub
         c = New CopyClass
         c.DirFrom = TextBox1.Text
         c.DirTo = TextBox2.Text
@@ -51,6 +52,7 @@ Public Class Form1
                                  "c21", "c22", "c23", "c24", "c25", "c26",
                                  "d22"}
 
+        If BackgroundWorker2.IsBusy Then Exit Sub
         c = New CopyClass
         c.DirFrom = TextBox1.Text
         c.DirTo = TextBox2.Text
@@ -104,13 +106,15 @@ Public Class Form1
 
     Private Sub BackgroundWorker_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted, BackgroundWorker2.RunWorkerCompleted
         MsgBox(e.Result)
-        ' c is cleared only after completion, because progress events read c.FilesCount.
-        c = Nothing
+        ' c is cleared only after both workers complete, because progress events read c.FilesCount.
+        If Not BackgroundWorker1.IsBusy AndAlso Not BackgroundWorker2.IsBusy Then c = Nothing
     End Sub
 #End Region
 
 #Region "Correct the .tfw values in same dir (deluje)"
     Private Sub SameDirProcedure(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PopraviToolStripMenuItem.Click
+        ' The values are read with the Slovenian decimal comma, whatever the machine's culture.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("sl-SI")
         Dim tt As New DataTable 'datatable to display on datagridview
         tt.Columns.Add("0") 'world line 1
         tt.Columns.Add("1") 'rotation 2
@@ -161,8 +165,12 @@ Public Class Form1
             tiDrugi = CDbl(afterArr(0).Replace(".", ",")).ToString("0.00000000").Replace(",", ".") + vbCrLf + CDbl(afterArr(1).Replace(".", ",")).ToString("0.0").Replace(",", ".") + vbCrLf + CDbl(afterArr(2).Replace(".", ",")).ToString("0.0").Replace(",", ".") + vbCrLf + CDbl(afterArr(3).Replace(".", ",")).ToString("0.00000000").Replace(",", ".") + vbCrLf + (CDbl(afterArr(4).Replace(".", ",")) - 5000000).ToString("0.000000").Replace(",", ".") + vbCrLf + (CDbl(afterArr(5).Replace(".", ",")) - 5000000).ToString("0.000000").Replace(",", ".") + vbCrLf
 
             ' Output goes to a separate folder under the same file name, so the source .tfw files
-            ' are left as they are.
-            SaveTextToFile(tiDrugi, "D:\Podatki\out\" & System.IO.Path.GetFileName(fileName), "")
+            ' are left as they are. A failed write is shown and ends the task.
+            Dim ErrInfo As String = ""
+            If Not SaveTextToFile(tiDrugi, "D:\Podatki\out\" & System.IO.Path.GetFileName(fileName), ErrInfo) Then
+                MsgBox(ErrInfo)
+                Exit Sub
+            End If
             Dim Newrow As DataRow
             Newrow = tt.NewRow() 'create data row object to populate for datagridview
             Newrow(0) = (CDbl(afterArr(0).Replace(".", ",")).ToString("0.00000000")).Replace(",", ".")
@@ -180,6 +188,8 @@ Public Class Form1
 
 #Region "Correct the .tfw values in all sub dirs (deluje)"
     Private Sub SubDirProcedure(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+        ' The values are read with the Slovenian decimal comma, whatever the machine's culture.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("sl-SI")
 
         Dim tt As New DataTable 'datatable to display on datagridview
         tt.Columns.Add("0") 'world line 1
@@ -237,10 +247,13 @@ Public Class Form1
                 Exit Sub
             End Try
 
-            ' The backup is written before the original is overwritten. It holds FileCont, whose
-            ' line breaks are already ";", not the file's original text.
-            SaveTextToFile(FileCont, fileName & ".bak2")
-            SaveTextToFile(tiCor, fileName)
+            ' The backup of the file's original text is written first. A failed write is shown and
+            ' ends the task, so the original is not overwritten when its backup failed.
+            Dim ErrInfo As String = ""
+            If Not SaveTextToFile(My.Computer.FileSystem.ReadAllText(fileName), fileName & ".bak2", ErrInfo) OrElse Not SaveTextToFile(tiCor, fileName, ErrInfo) Then
+                MsgBox(ErrInfo)
+                Exit Sub
+            End If
             Dim Newrow As DataRow
             Newrow = tt.NewRow() 'create data row object to populate for datagridview
             Newrow(0) = (CDbl(afterArr(0).Replace(".", ",")).ToString("0.00000000")).Replace(",", ".")
@@ -258,9 +271,10 @@ Public Class Form1
 
 
     ''' <summary>
-    ''' StreamWriter replaces any existing file. Any failure returns False instead of throwing.
+    ''' StreamWriter replaces any existing file. Any failure returns False, with its message in
+    ''' ErrInfo, instead of throwing.
     ''' </summary>
-    Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
+    Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
         Dim objReader As System.IO.StreamWriter
         Try

@@ -90,6 +90,29 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub CopyTextToOneFile_WhileACopyRuns()
+        Dim one = NewFolder("one"), from = NewFolder("from"), [to] = NewFolder("to")
+        File.WriteAllText(Path.Combine(one, "a.txt"), "A")
+        For i = 1 To 200
+            File.WriteAllText(Path.Combine(from, i & ".txt"), New String("x"c, 200000))
+        Next
+        Using form As New Form1
+            form.TextBox1.Text = one
+            form.TextBox2.Text = [to]
+            ' The second click on Copy comes while its job still runs; the copy then ends first.
+            Run(form, Sub()
+                          form.Button1.PerformClick()
+                          form.Button1.PerformClick()
+                          form.TextBox1.Text = from
+                          form.Button2.PerformClick()
+                      End Sub,
+                Function() Not form.BackgroundWorker1.IsBusy AndAlso Not form.BackgroundWorker2.IsBusy AndAlso form.c Is Nothing)
+            Assert.Equal("200 / 200 Done", form.Label1.Text)
+        End Using
+        Assert.Equal("A", File.ReadAllText(Path.Combine([to], "a.txt")))
+    End Sub
+
+    <Fact>
     Public Sub SameDirTfw_WritesXAndYLess5000000ToOut()
         UseTfwFolder()
         Directory.CreateDirectory("F:\dof5_barvni_utm_tif_onedir")
@@ -105,19 +128,55 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub SameDirTfw_ReadsTheDecimalCommaUnderADotCulture()
+        UseTfwFolder()
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        File.WriteAllText(Directory.CreateDirectory("F:\dof5_barvni_utm_tif_onedir").FullName & "/a.tfw", "0.5" & vbCrLf & "0" & vbCrLf & "0" & vbCrLf & "-0.5" & vbCrLf & "5383000.25" & vbCrLf & "5098000" & vbCrLf)
+        Using form As New Form1
+            Run(form, AddressOf form.PopraviToolStripMenuItem.PerformClick)
+        End Using
+        Assert.Equal("0.50000000" & vbCrLf & "0.0" & vbCrLf & "0.0" & vbCrLf & "-0.50000000" & vbCrLf & "383000.250000" & vbCrLf & "98000.000000" & vbCrLf, File.ReadAllText("D:\Podatki\out\a.tfw"))
+    End Sub
+
+    <Fact>
+    Public Sub SameDirTfw_StopsWhenAnOutputCannotBeWritten()
+        UseTfwFolder()
+        Directory.CreateDirectory("D:\Podatki\out\a.tfw")
+        File.WriteAllText(Directory.CreateDirectory("F:\dof5_barvni_utm_tif_onedir").FullName & "/a.tfw", "1" & vbCrLf & "0" & vbCrLf & "0" & vbCrLf & "-1" & vbCrLf & "5417929.5" & vbCrLf & "7121500" & vbCrLf)
+        Using form As New Form1
+            Run(form, AddressOf form.PopraviToolStripMenuItem.PerformClick)
+            Assert.Null(form.DataGridView1.DataSource)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SubDirTfw_RewritesXAndYPlus5000000AndKeepsABackup()
         UseTfwFolder()
         Dim crlf = Directory.CreateDirectory("F:\dof_cb_gk_tif/crlf").FullName, lf = Directory.CreateDirectory("F:\dof_cb_gk_tif/lf").FullName
-        File.WriteAllText(Path.Combine(crlf, "a.tfw"), "1.000000" & vbCrLf & "0.000000" & vbCrLf & "0.000000" & vbCrLf & "-1.000000" & vbCrLf & "417929.50" & vbCrLf & "7121500.0" & vbCrLf)
-        File.WriteAllText(Path.Combine(lf, "b.tfw"), "0.5" & vbLf & "0" & vbLf & "0" & vbLf & "-0.5" & vbLf & "383000.25" & vbLf & "98000")
+        Dim a = "1.000000" & vbCrLf & "0.000000" & vbCrLf & "0.000000" & vbCrLf & "-1.000000" & vbCrLf & "417929.50" & vbCrLf & "7121500.0" & vbCrLf
+        Dim b = "0.5" & vbLf & "0" & vbLf & "0" & vbLf & "-0.5" & vbLf & "383000.25" & vbLf & "98000"
+        File.WriteAllText(Path.Combine(crlf, "a.tfw"), a)
+        File.WriteAllText(Path.Combine(lf, "b.tfw"), b)
         Using form As New Form1
             Run(form, AddressOf form.ToolStripMenuItem1.PerformClick)
             Assert.Equal(2, DirectCast(form.DataGridView1.DataSource, DataTable).Rows.Count)
         End Using
         Assert.Equal("1.00000000" & vbCrLf & "0.0" & vbCrLf & "0.0" & vbCrLf & "-1.00000000" & vbCrLf & "5417929.500000" & vbCrLf & "12121500.000000" & vbCrLf, File.ReadAllText(Path.Combine(crlf, "a.tfw")))
-        Assert.Equal("1.000000;0.000000;0.000000;-1.000000;417929.50;7121500.0;", File.ReadAllText(Path.Combine(crlf, "a.tfw.bak2")))
+        Assert.Equal(a, File.ReadAllText(Path.Combine(crlf, "a.tfw.bak2")))
         Assert.Equal("0.50000000" & vbCrLf & "0.0" & vbCrLf & "0.0" & vbCrLf & "-0.50000000" & vbCrLf & "5383000.250000" & vbCrLf & "5098000.000000" & vbCrLf, File.ReadAllText(Path.Combine(lf, "b.tfw")))
-        Assert.Equal("0.5;0;0;-0.5;383000.25;98000", File.ReadAllText(Path.Combine(lf, "b.tfw.bak2")))
+        Assert.Equal(b, File.ReadAllText(Path.Combine(lf, "b.tfw.bak2")))
+    End Sub
+
+    <Fact>
+    Public Sub SubDirTfw_KeepsTheOriginalWhenItsBackupCannotBeWritten()
+        UseTfwFolder()
+        Dim original = "1" & vbCrLf & "0" & vbCrLf & "0" & vbCrLf & "-1" & vbCrLf & "417929.5" & vbCrLf & "7121500" & vbCrLf
+        File.WriteAllText(Directory.CreateDirectory("F:\dof_cb_gk_tif/a.tfw.bak2").Parent.FullName & "/a.tfw", original)
+        Using form As New Form1
+            Run(form, AddressOf form.ToolStripMenuItem1.PerformClick)
+            Assert.Null(form.DataGridView1.DataSource)
+        End Using
+        Assert.Equal(original, File.ReadAllText("F:\dof_cb_gk_tif/a.tfw"))
     End Sub
 
     <Fact>

@@ -101,7 +101,7 @@ Public Class Form1
         ProgressBar1.Value = e.ProgressPercentage
         ' Both workers share c. Only one job should run at a time, because starting another
         ' replaces c and the count shown.
-        Label1.Text = CStr(CInt(e.UserState)) & " / " & CStr(c.FilesCount) & " Done"
+        Label1.Text = CStr(e.UserState) & " / " & CStr(c.FilesCount) & " Done"
     End Sub
 
     Private Sub BackgroundWorker_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted, BackgroundWorker2.RunWorkerCompleted

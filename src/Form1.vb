@@ -74,16 +74,11 @@ Public Class Form1
     Private Sub BackgroundWorker2_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker2.DoWork
         Dim FilesCount As Long = 0
         Dim ErrorCount As Long = 0
-        Dim Counter As Long = 0
 
         For Each datoteka As String In DirectCast(e.Argument, CopyClass).Files
             FilesCount += 1
             Dim FileCont As String = My.Computer.FileSystem.ReadAllText(datoteka)
             Dim outName = System.IO.Path.Combine(DirectCast(e.Argument, CopyClass).DirTo, "output.txt")
-
-            Dim TxtReader As New System.IO.StringReader(FileCont)
-
-            Counter = 0
 
             ' Appends, so an existing output.txt keeps growing across runs. Each file's text is
             ' followed by CRLF.
@@ -301,10 +296,8 @@ Public Class Form1
                 ' Files 1, 1001, ..., 6001 each start a new subfolder named by that number, e.g.
                 ' files 1001–2000 go to "1001". Files past 7000 stay in "6001".
                 Case 1, 1000 + 1, 2000 + 1, 3000 + 1, 4000 + 1, 5000 + 1, 6000 + 1
-                    Dim directorypath As String
-                    directorypath = System.IO.Path.Combine(TextBox1.Text, CStr(counter))
-                    My.Computer.FileSystem.CreateDirectory(directorypath)
-                    folder = directorypath
+                    folder = System.IO.Path.Combine(TextBox1.Text, CStr(counter))
+                    My.Computer.FileSystem.CreateDirectory(folder)
             End Select
             ' The file list was read before any folder was created, so moved files are not visited
             ' again. Move throws if the name already exists in the target.
